@@ -1,0 +1,36 @@
+using System;
+using System.IO;
+
+namespace MELVALOR.IO
+{
+	/// <summary>
+	/// ファイルパスを表現する　（System.IO.Pathベース。対応しているのは _safe_ で記載しています）
+	/// </summary>
+	public class Path
+	{
+		/// <summary>
+		/// _safe_
+		/// </summary>
+		public static readonly char DirectorySeparatorChar = '/';
+
+		private Path(){
+
+		}
+
+		/// <summary>
+		/// _safe_
+		/// </summary>
+		public static string Combine(string path1, string path2){
+			// This uses the local platform's Path, so on Windows the result may join with '\\'.
+			return System.IO.Path.Combine(path1,path2);
+		}
+
+		/// <summary>
+		/// _safe_
+		/// </summary>
+		public static String GetExtension(string path){
+			return System.IO.Path.GetExtension(path);
+		}
+
+	}
+}
