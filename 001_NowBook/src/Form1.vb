@@ -24,7 +24,7 @@ Public Class Form1
         "GetPrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As System.Text.StringBuilder, ByVal nSize As UInt32, ByVal lpFileName As String) As UInt32
     '設定書き込み
     Public Declare Function WritePrivateProfileString Lib "kernel32" Alias _
-    "WritePrivateProfileStringA" (ByRef lpApplicationName As String, ByRef lpKeyName As String, ByRef lpString As String, ByRef lpFileName As String) As Long
+    "WritePrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Long
     'FTPを使うためのオブジェクト
     Private FtpClient As FtpClient
     'カレントディレクトリ
@@ -237,7 +237,7 @@ ErrHandle:
             delInfo.Delete()
             wc.DownloadFile("http://images-jp.amazon.com/images/P/" & ISBNText & ".09.LZZZZZZZ.jpg", ".\" & "__ab.jpg")
             If System.IO.File.Exists(".\" & "__ab.jpg") Then
-                Dim img As Image = Image.FromFile(".\" & "__ab.jpg")
+                Dim img As Image = Image.FromFile(IO.Path.GetFullPath(".\" & "__ab.jpg"))
                 Dim imgW As Long = img.Width
                 Dim imgH As Long = img.Height
                 img.Dispose()
@@ -262,7 +262,7 @@ ErrHandle:
         'PNG
         If PngNameText <> "" Then
             'アップロード開始
-            PictureBox1.Image.Save(".\" & PngNameText, ImageFormat.Png)
+            PictureBox1.Image.Save(IO.Path.GetFullPath(".\" & PngNameText), ImageFormat.Png)
             'ファイル名を取得
             Dim vUploadPName As New IO.FileInfo(".\" & PngNameText)
 
@@ -379,7 +379,7 @@ ErrHandle:
         Dim RateY As Long = CLng(GetINIValue("PNG", "RateY", "47", ".\NowBook.ini"))
         Dim RateMaxfontsize As Long = CLng(GetINIValue("PNG", "RateMax", "0", ".\NowBook.ini"))
         Dim RateDisp As Long = CLng(GetINIValue("PNG", "RateDisp", "1", ".\NowBook.ini"))
-        Dim RateShadow As String
+        Dim RateShadow As String = GetINIValue("PNG", "RateShadow", "0", ".\NowBook.ini")
 
         Dim TitleFontName As String = GetINIValue("PNG", "TitleFontName", "MS UI Gothic", ".\NowBook.ini")
         Dim TitleFontSize As Single = CSng(GetINIValue("PNG", "TitleFontSize", "12", ".\NowBook.ini"))
@@ -407,7 +407,7 @@ ErrHandle:
         Dim RatecolorObj As System.Drawing.Color = System.Drawing.ColorTranslator.FromHtml(RateFontColorStr)
 
         If System.IO.File.Exists(PngBase) Then
-            PictureBox1.Image = Drawing.Bitmap.FromFile(PngBase)
+            PictureBox1.Image = Drawing.Bitmap.FromFile(IO.Path.GetFullPath(PngBase))
             Dim g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(PictureBox1.Image)
             If (Titlename <> "") And TitleDisp = 1 Then
                 Dim myFont As System.Drawing.Font = New System.Drawing.Font(TitleFontName, TitleFontSize)
@@ -479,7 +479,7 @@ ErrHandle:
                         Case 0
                             Dim vImagepath0 As String = ".\" + "__ab.bmp"
                             If System.IO.File.Exists(vImagepath0) Then
-                                Dim img As Image = Image.FromFile(vImagepath0)
+                                Dim img As Image = Image.FromFile(IO.Path.GetFullPath(vImagepath0))
                                 ' If both sizes are 0 the cover is drawn at 32x32. If only one is
                                 ' 0 it keeps the cover's aspect ratio. For example, a 100x150
                                 ' cover with width 30 and height 0 gets height 150 * 30 / 100 =
@@ -498,7 +498,7 @@ ErrHandle:
                         Case 1
                             Dim vImagepath0 As String = ".\" + "__ab.jpg"
                             If System.IO.File.Exists(vImagepath0) Then
-                                Dim img As Image = Image.FromFile(vImagepath0)
+                                Dim img As Image = Image.FromFile(IO.Path.GetFullPath(vImagepath0))
                                 If ArtWidth = 0 And ArtHeight = 0 Then
                                     ArtWidth = 32
                                     ArtHeight = 32
@@ -513,7 +513,7 @@ ErrHandle:
                         Case 2
                             Dim vImagepath0 As String = ".\" + "__ab.png"
                             If System.IO.File.Exists(vImagepath0) Then
-                                Dim img As Image = Image.FromFile(vImagepath0)
+                                Dim img As Image = Image.FromFile(IO.Path.GetFullPath(vImagepath0))
                                 If ArtWidth = 0 And ArtHeight = 0 Then
                                     ArtWidth = 32
                                     ArtHeight = 32
@@ -587,7 +587,7 @@ ErrHandle:
     ''' </summary>
     Private Sub PictureBox1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.Click
         HtmlNameText = GetINIValue("FTP", "HtmlName", "nr.html", ".\NowBook.ini")
-        Process.Start(".\" + HtmlNameText)
+        Process.Start(IO.Path.GetFullPath(".\" + HtmlNameText))
     End Sub
 
     ''' <summary>

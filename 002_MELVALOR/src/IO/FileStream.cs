@@ -140,10 +140,11 @@ namespace MELVALOR.IO
 		/// </summary>
 		public override void Close(){
 			if(_CanWrite){//コネクションを確立して、データを送る
-				// The buffer is copied into a new stream whose position is at its end after
-				// WriteTo.
+				// The buffer is copied into a new stream, rewound so the upload starts at its
+				// first byte.
 				using(System.IO.MemoryStream Stream = new System.IO.MemoryStream()){
 					_BaseStream.WriteTo(Stream);
+					Stream.Position = 0;
 
 					// The upload happens here; if it throws, the base stream is not closed.
 					this._FileInfo.SaveFileData(Stream);

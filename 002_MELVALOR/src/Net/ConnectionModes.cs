@@ -12,6 +12,10 @@ namespace MELVALOR.Net
         /// <summary>
         /// PASVモードで接続
         /// </summary>
-        Passive=1
+        Passive=1,
+        /// <summary>
+        /// EPSVモードで接続
+        /// </summary>
+        ExtendedPassive=2
     }
 }

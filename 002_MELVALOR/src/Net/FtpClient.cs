@@ -379,7 +379,7 @@ namespace MELVALOR.Net
         }
 
         /// <summary>
-        /// Every data command gets its own PORT or PASV command with byte counters attached; an
+        /// Every data command gets its own PORT, PASV or EPSV command with byte counters attached; an
         /// unknown mode returns null.
         /// </summary>
         internal MELVALOR.Net.Command.ConnectionCommandBase GetConnectionCommand()
@@ -395,6 +395,9 @@ namespace MELVALOR.Net
 					break;
 				case ConnectionModes.Passive :
 					cmd = new MELVALOR.Net.Command.PASV();
+					break;
+				case ConnectionModes.ExtendedPassive :
+					cmd = new MELVALOR.Net.Command.EPSV();
 					break;
 				default :
 					return null;
@@ -438,7 +441,7 @@ namespace MELVALOR.Net
         internal bool ExistsDirectory(string Path)
 		{
 			//キャッシュを参照
-            ListData[] data = _ListCache.GetData(Path);
+            string data = _ListCache.GetData(Path);
 			// Any cached listing counts as proof of existence, so no server round trip is made;
 			// otherwise a CWD that fails means the directory is absent.
 			if(data != null) return true;

@@ -17,7 +17,7 @@ namespace MELVALOR.Net.Command
         /// <param name="Commands">
         /// 複数にまとめられたコマンドの配列
         /// </param>
-        public CommandPack ( CommandBase[] Commands )
+        public CommandPack ( params CommandBase[] Commands )
             : base ( false )
         {
             this._Commands = new ArrayList ( Commands );

@@ -26,6 +26,10 @@ namespace MELVALOR.Net.Command
 		/// </summary>
 		Code_227=227,
 		/// <summary>
+		/// 拡張パッシブモード接続番号
+		/// </summary>
+		Code_229=229,
+		/// <summary>
 		/// リクエスト終了
 		/// </summary>
 		Code_250=250,
