@@ -587,7 +587,13 @@ ErrHandle:
     ''' </summary>
     Private Sub PictureBox1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.Click
         HtmlNameText = GetINIValue("FTP", "HtmlName", "nr.html", ".\NowBook.ini")
-        Process.Start(IO.Path.GetFullPath(".\" + HtmlNameText))
+        ' Mono's shell open tries to run the page itself and never reaches the desktop's opener, so
+        ' on Linux the full path goes to xdg-open.
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            Process.Start("xdg-open", """" & IO.Path.GetFullPath(".\" + HtmlNameText) & """")
+        Else
+            Process.Start(".\" + HtmlNameText)
+        End If
     End Sub
 
     ''' <summary>
