@@ -25,7 +25,9 @@ allow_writeable_chroot=YES
 secure_chroot_dir=/tmp/nowbook-vsftpd/empty
 pam_service_name=vsftpd
 CONF
-if ! (exec 3<>/dev/tcp/127.0.0.1/21) 2>/dev/null; then
+if ! pgrep -f "vsftpd /tmp/nowbook-vsftpd/vsftpd.conf" >/dev/null; then
+  pkill -x vsftpd || true   # a vsftpd started from Debian's own config would hold port 21 read-only
+  sleep 0.5
   vsftpd /tmp/nowbook-vsftpd/vsftpd.conf &
   for i in $(seq 50); do (exec 3<>/dev/tcp/127.0.0.1/21) 2>/dev/null && break; sleep 0.1; done
 fi

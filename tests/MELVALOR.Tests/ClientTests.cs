@@ -10,7 +10,7 @@ using Xunit;
 public class ClientTests
 {
     [Fact]
-    public void ConnectLogsOnRaisesItsEventsAndCloseSendsQuit()
+    public void ConnectLogsOnRaisesItsEventsAndMessagesAndCloseSendsQuit()
     {
         FtpClient client = FtpServer.NewClient(FtpServer.Password);
         List<string> events = new List<string>();
@@ -19,6 +19,8 @@ public class ClientTests
         client.ConnectionOpened += (s, e) => events.Add("Opened");
         client.ConnectionClosed += (s, e) => events.Add("Closed");
         client.MessageSend += (s, e) => sent.Append(e.Message);
+        StringBuilder received = new StringBuilder();
+        client.MessageReceive += (s, e) => received.Append(e.Message);
 
         Assert.True(client.Connect());
         Assert.True(client.Connected);
@@ -27,6 +29,7 @@ public class ClientTests
         Assert.False(client.Connected);
         Assert.Equal(new[] { "Opening", "Opened", "Closed" }, events);
         Assert.Equal("USER " + FtpServer.User + "\r\nPASS ********\r\nQUIT\r\n", sent.ToString());
+        Assert.Matches("^220[ -].*\r\n331 .*\r\n230 .*\r\n221 .*\r\n$", received.ToString());
     }
 
     [Fact]
