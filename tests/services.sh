@@ -28,6 +28,6 @@ CONF
 if ! pgrep -f "vsftpd /tmp/nowbook-vsftpd/vsftpd.conf" >/dev/null; then
   pkill -x vsftpd || true   # a vsftpd started from Debian's own config would hold port 21 read-only
   sleep 0.5
-  vsftpd /tmp/nowbook-vsftpd/vsftpd.conf &
+  vsftpd /tmp/nowbook-vsftpd/vsftpd.conf >/dev/null 2>&1 &
   for i in $(seq 50); do (exec 3<>/dev/tcp/127.0.0.1/21) 2>/dev/null && break; sleep 0.1; done
 fi
