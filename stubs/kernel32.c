@@ -47,8 +47,7 @@ static int same(const char *start, const char *end, const char *name)
     return (size_t)(end - start) == n && strncasecmp(start, name, n) == 0;
 }
 
-/* Walks the lines of text. Returns the line of key in section (key NULL: the section's
-   header), or NULL. *after is where a new key of the section goes (NULL when the section is
+/* Walks the lines of text. Returns the line of key in section, or NULL. *after is where a new key of the section goes (NULL when the section is
    missing); *value and *value_end delimit the key's value. */
 static const char *find(const char *text, const char *section, const char *key,
                         const char **after, const char **value, const char **value_end)
@@ -69,20 +68,17 @@ static const char *find(const char *text, const char *section, const char *key,
             s++;
             trim(&s, &close);
             in_section = same(s, close, section);
-            if (in_section) {
-                *after = next;
-                if (!key) return line;
-            }
+            if (in_section) *after = next;
             continue;
         }
         if (!in_section || s == e || *s == ';') continue;
-        if (s < e) *after = next;
+        *after = next;
         eq = memchr(s, '=', e - s);
         if (!eq) continue;
         {
             const char *ks = s, *ke = eq;
             trim(&ks, &ke);
-            if (key && same(ks, ke, key)) {
+            if (same(ks, ke, key)) {
                 *value = eq + 1;
                 *value_end = e;
                 trim(value, value_end);
@@ -97,7 +93,7 @@ uint32_t GetPrivateProfileStringA(const char *section, const char *key, const ch
                                   char *buffer, uint32_t size, const char *file)
 {
     char *text = read_all(file);
-    const char *after, *value = def ? def : "", *value_end = value + strlen(value);
+    const char *after, *value, *value_end;
     uint32_t n;
     if (size == 0) return 0;
     if (!text || !find(text, section, key, &after, &value, &value_end)) {
