@@ -15,7 +15,7 @@ Public Class DialogTests
         WriteIni(ftp, "[Amazon]", "AssociateID=tag-22")
         Dim main As NowBook.Form1 = Start()
         Dim fields As String() = {"ServerText", "UserText", "PassText", "PathText", "HtmlText", "PNGText", "AmazonText"}
-        Dim shown As String() = Nothing
+        Dim shown As String() = Nothing, ftpSection As String = Section("FTP")
 
         WhenShown(Of NowBook.Form2)(
             Sub(settings)
@@ -27,7 +27,6 @@ Public Class DialogTests
             End Sub)
         Click(main, "Button2")
         Assert.Equal({"127.0.0.1", FtpUser, FtpPassword, ftp, "nr.html", "nr.png", "tag-22"}, shown)
-        Dim ftpSection As String = Section("FTP")
         Assert.Equal(ftpSection, Section("FTP"))
         Assert.Contains("AssociateID=tag-22", Section("Amazon"))
 
