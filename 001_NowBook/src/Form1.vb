@@ -202,16 +202,12 @@ ErrHandle:
             FtpClient.ConnectionMode = ConnectionModes.ExtendedPassive
             If FtpClient.Connect = False Then
                 'サーバーに接続させる。
-                FtpClient = Nothing
-                DrawPngPicture("", "", "", "", False, 0)
-                Exit Sub
+                GoTo ChkError
             End If
         ElseIf FtpClient.Connected = False Then
             If FtpClient.Connect = False Then
                 'サーバーに接続させる。
-                FtpClient = Nothing
-                DrawPngPicture("", "", "", "", False, 0)
-                Exit Sub
+                GoTo ChkError
             End If
         End If
         'カレントディレクトリを変更

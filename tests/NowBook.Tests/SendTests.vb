@@ -111,4 +111,21 @@ Public Class SendTests
         Assert.False(File.Exists("nr.html"))
         main.Close()
     End Sub
+
+    <Fact>
+    Sub ARefusedLogonGivesAConnectionErrorAndTheNextSendWorksOnceThePasswordIsRight()
+        NewFolder()
+        Dim ftp As String = NewFtpFolder()
+        WriteIni(ftp)
+        File.WriteAllText("NowBook.ini", Ini().Replace("Password=" & FtpPassword, "Password=wrong-" & FtpPassword))
+        Dim main As NowBook.Form1 = Start()
+        Assert.Equal("ftp接続エラー", Send(main))
+        Assert.Empty(Directory.GetFiles(OnServer(ftp)))
+        Assert.True(Find(Of Button)(main, "Button1").Enabled)
+
+        WriteIni(ftp)
+        Assert.Equal("Upload Success.", Send(main))
+        Assert.Equal({"nr.html", "nr.png"}, Directory.GetFiles(OnServer(ftp)).Select(AddressOf Path.GetFileName).OrderBy(Function(n) n))
+        main.Close()
+    End Sub
 End Class
