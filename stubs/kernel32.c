@@ -111,7 +111,7 @@ uint32_t GetPrivateProfileStringA(const char *section, const char *key, const ch
     return n;
 }
 
-int64_t WritePrivateProfileStringA(const char *section, const char *key, const char *string,
+int32_t WritePrivateProfileStringA(const char *section, const char *key, const char *string,
                                    const char *file)
 {
     char *text = read_all(file), *path = unix_path(file);

@@ -24,7 +24,7 @@ Public Class Form1
         "GetPrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As System.Text.StringBuilder, ByVal nSize As UInt32, ByVal lpFileName As String) As UInt32
     '設定書き込み
     Public Declare Function WritePrivateProfileString Lib "kernel32" Alias _
-    "WritePrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Long
+    "WritePrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Integer
     'FTPを使うためのオブジェクト
     Private FtpClient As FtpClient
     'カレントディレクトリ
@@ -115,9 +115,10 @@ ErrHandle:
             DisplayRate = 0
         End If
         ' A raw "&" would start a new query parameter in the search URL, so it is turned into a
-        ' space. The unreplaced text is still what gets drawn on the badge.
-        Dim ArtistUnicode As String = Replace(ArtistText, "&", " ")
-        Dim TitleUnicode As String = Replace(TitleText, "&", " ")
+        ' space. A '"' would end the page's content attribute and a "#" the URL, so both are
+        ' percent-encoded. The unreplaced text is still what gets drawn on the badge.
+        Dim ArtistUnicode As String = Replace(Replace(Replace(ArtistText, "&", " "), """", "%22"), "#", "%23")
+        Dim TitleUnicode As String = Replace(Replace(Replace(TitleText, "&", " "), """", "%22"), "#", "%23")
         Dim RateString As String
         If DisplayRate = 0 Then
             RateString = ""
@@ -407,6 +408,7 @@ ErrHandle:
             Dim g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(PictureBox1.Image)
             If (Titlename <> "") And TitleDisp = 1 Then
                 Dim myFont As System.Drawing.Font = New System.Drawing.Font(TitleFontName, TitleFontSize)
+                Dim myBrush As New SolidBrush(TitlecolorObj)
                 ' Max values are Shift_JIS byte limits passed to LeftB. A value of 0 or less
                 ' leaves the text uncut.
                 If TitleMaxfontsize > 0 Then
@@ -416,50 +418,57 @@ ErrHandle:
                 ' pixel right and 1 pixel down.
                 If TitleShadow = 1 Then
                     g.DrawString(Titlename, myFont, System.Drawing.Brushes.Black, TitleX, TitleY)
-                    g.DrawString(Titlename, myFont, New SolidBrush(TitlecolorObj), TitleX + 1, TitleY + 1)
+                    g.DrawString(Titlename, myFont, myBrush, TitleX + 1, TitleY + 1)
                 Else
-                    g.DrawString(Titlename, myFont, New SolidBrush(TitlecolorObj), TitleX, TitleY)
+                    g.DrawString(Titlename, myFont, myBrush, TitleX, TitleY)
                 End If
                 myFont.Dispose()
+                myBrush.Dispose()
             End If
             If (artistname <> "") And ArtistDisp = 1 Then
                 Dim myFont2 As System.Drawing.Font = New System.Drawing.Font(ArtistFontName, ArtistFontSize)
+                Dim myBrush2 As New SolidBrush(ArtistcolorObj)
                 If ArtistMaxfontsize > 0 Then
                     artistname = LeftB(artistname, CLng(ArtistMaxfontsize))
                 End If
                 If ArtistShadow = 1 Then
                     g.DrawString(artistname, myFont2, System.Drawing.Brushes.Black, ArtistX, ArtistY)
-                    g.DrawString(artistname, myFont2, New SolidBrush(ArtistcolorObj), ArtistX + 1, ArtistY + 1)
+                    g.DrawString(artistname, myFont2, myBrush2, ArtistX + 1, ArtistY + 1)
                 Else
-                    g.DrawString(artistname, myFont2, New SolidBrush(ArtistcolorObj), ArtistX, ArtistY)
+                    g.DrawString(artistname, myFont2, myBrush2, ArtistX, ArtistY)
                 End If
                 myFont2.Dispose()
+                myBrush2.Dispose()
             End If
             If (Datename <> "") And DateDisp = 1 Then
                 Dim myFont3 As System.Drawing.Font = New System.Drawing.Font(DateFontName, DateFontSize)
+                Dim myBrush3 As New SolidBrush(DatecolorObj)
                 If DateMaxfontsize > 0 Then
                     Datename = LeftB(Datename, CLng(DateMaxfontsize))
                 End If
                 If DateShadow = 1 Then
                     g.DrawString(Datename, myFont3, System.Drawing.Brushes.Black, DateX, DateY)
-                    g.DrawString(Datename, myFont3, New SolidBrush(DatecolorObj), DateX + 1, DateY + 1)
+                    g.DrawString(Datename, myFont3, myBrush3, DateX + 1, DateY + 1)
                 Else
-                    g.DrawString(Datename, myFont3, New SolidBrush(DatecolorObj), DateX, DateY)
+                    g.DrawString(Datename, myFont3, myBrush3, DateX, DateY)
                 End If
                 myFont3.Dispose()
+                myBrush3.Dispose()
             End If
             If (ratename <> "") And RateDisp = 1 Then
                 Dim myFont4 As System.Drawing.Font = New System.Drawing.Font(RateFontName, RateFontSize)
+                Dim myBrush4 As New SolidBrush(RatecolorObj)
                 If RateMaxfontsize > 0 Then
                     ratename = LeftB(ratename, CLng(RateMaxfontsize))
                 End If
                 If RateShadow = 1 Then
                     g.DrawString(ratename, myFont4, System.Drawing.Brushes.Black, RateX, RateY)
-                    g.DrawString(ratename, myFont4, New SolidBrush(RatecolorObj), RateX + 1, RateY + 1)
+                    g.DrawString(ratename, myFont4, myBrush4, RateX + 1, RateY + 1)
                 Else
-                    g.DrawString(ratename, myFont4, New SolidBrush(RatecolorObj), RateX, RateY)
+                    g.DrawString(ratename, myFont4, myBrush4, RateX, RateY)
                 End If
                 myFont4.Dispose()
+                myBrush4.Dispose()
             End If
             If artflg = True Then
                 'アートワーク
@@ -644,12 +653,12 @@ ErrHandle:
         If IsNumeric(ypt) Then
             Me.Top = CInt(CLng(ypt))
         Else
-            Me.Top = 50
+            Me.Top = 10
         End If
         If IsNumeric(xpt) Then
             Me.Left = CInt(CLng(xpt))
         Else
-            Me.Left = 10
+            Me.Left = 50
         End If
         MyBase.OnLoad(e)
     End Sub

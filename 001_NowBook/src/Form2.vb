@@ -17,7 +17,7 @@ Public Class Form2
     Declare Function WritePrivateProfileString Lib "kernel32" Alias _
             "WritePrivateProfileStringA" (ByVal lpApplicationName As String, _
             ByVal lpKeyName As String, ByVal lpString As String, _
-            ByVal lpFileName As String) As Long
+            ByVal lpFileName As String) As Integer
 
 #End Region
 
@@ -50,13 +50,13 @@ Public Class Form2
         If IsNumeric(yPos) = True Then
             Me.Top = CLng(yPos)
         Else
-            Me.Top = 150
+            Me.Top = 100
         End If
 
         If IsNumeric(xPos) = True Then
             Me.Left = CLng(xPos)
         Else
-            Me.Left = 100
+            Me.Left = 150
         End If
 
         ' These defaults apply only when the key is absent from the file.

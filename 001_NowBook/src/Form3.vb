@@ -47,7 +47,7 @@ Public Class Form3
     ' INIのGetKey関数
     Declare Ansi Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" (<MarshalAs(UnmanagedType.LPStr)> ByVal lpApplicationName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpKeyName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpDefault As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpReturnedString As System.Text.StringBuilder, ByVal nSize As UInt32, <MarshalAs(UnmanagedType.LPStr)> ByVal lpFileName As String) As UInt32
     ' INIのSetKey関数
-    Declare Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Long
+    Declare Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Integer
     ''' <summary>
     ''' Returns Def when the key or the file is missing. The buffer holds 256 characters including
     ''' the terminator, so a longer value comes back cut to 255. The A-suffixed call passes text
@@ -323,19 +323,19 @@ Public Class Form3
 
         '位置を決める
         Dim x, y As String
-        ' A missing key gives Left 200 and Top 150, while a stored non-numeric value gives Left
-        ' 150 and Top 200. CLng rounds a fractional value to a whole pixel.
+        ' A missing key or a stored non-numeric value gives Left 200 and Top 150. CLng rounds a
+        ' fractional value to a whole pixel.
         x = GetINIValue("Window", "Set2PosX", "200", ".\NowBook.ini")
         y = GetINIValue("Window", "Set2PosY", "150", ".\NowBook.ini")
         If IsNumeric(y) Then
             Me.Top = CLng(y)
         Else
-            Me.Top = 200
+            Me.Top = 150
         End If
         If IsNumeric(x) Then
             Me.Left = CLng(x)
         Else
-            Me.Left = 150
+            Me.Left = 200
         End If
 
 

@@ -151,4 +151,28 @@ Public Class DialogTests
         Assert.Equal({New Point(150, 100), New Point(200, 150), New Point(300, 220), New Point(340, 260)}, seen)
         Assert.Equal(New Point(210, 130), Start().Location)
     End Sub
+
+    <Fact>
+    Sub AStoredPositionThatIsNoNumberOpensEachWindowAtItsDefault()
+        NewFolder()
+        File.WriteAllText("NowBook.ini", "[Window]" & vbLf & "MainPosX=x" & vbLf & "MainPosY=" & vbLf & "Set1PosX=x" & vbLf &
+            "Set1PosY=" & vbLf & "Set2PosX=x" & vbLf & "Set2PosY=" & vbLf)
+        Dim main As NowBook.Form1 = Start()
+        Dim seen As New List(Of Point) From {main.Location}
+        WhenShown(Of NowBook.Form2)(
+            Sub(settings)
+                seen.Add(settings.Location)
+                Click(settings, "Button3")
+                Click(settings, "Button2")
+            End Sub)
+        WhenShown(Of NowBook.Form3)(
+            Sub(image)
+                seen.Add(image.Location)
+                Click(image, "Button9")
+            End Sub)
+        Click(main, "Button2")
+        main.Close()
+
+        Assert.Equal({New Point(50, 10), New Point(150, 100), New Point(200, 150)}, seen)
+    End Sub
 End Class

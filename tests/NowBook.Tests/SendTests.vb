@@ -16,15 +16,15 @@ Public Class SendTests
     Sub SendWithoutIsbnUploadsTheSearchPageAndTheBadgeWithTheText()
         NewFolder()
         Dim ftp As String = NewFtpFolder()
-        WriteIni(ftp, "[Book]", "Title=本の題名 & 続", "Artist=Writer", "[PNG]", "DateDisp=0")
+        WriteIni(ftp, "[Book]", "Title=本の""題名"" & 続", "Artist=Writer#2", "[PNG]", "DateDisp=0")
         Dim main As NowBook.Form1 = Start()
 
         Assert.Equal("Upload Success.", Send(main))
 
         Dim page As String = File.ReadAllText(OnServer(ftp & "nr.html"), ShiftJis)
         Assert.StartsWith("<html><head><meta http-equiv=""Refresh"" content=""0;URL=http://www.amazon.co.jp/exec/obidos/external-search/", page)
-        Assert.Contains("&mode=books-jp&encoding-string-jp=日本語&keyword=本の題名   続%20Writer""><meta", page)
-        Dim badge As Bitmap = DrawOn(DrawOn(BaseImage(), "本の題名 & 続", 12, Color.Gray, 40, 9), "Writer", 11, Color.Green, 47, 26)
+        Assert.Contains("&mode=books-jp&encoding-string-jp=日本語&keyword=本の%22題名%22   続%20Writer%232""><meta", page)
+        Dim badge As Bitmap = DrawOn(DrawOn(BaseImage(), "本の""題名"" & 続", 12, Color.Gray, 40, 9), "Writer#2", 11, Color.Green, 47, 26)
         Assert.True(SamePixels(badge, Uploaded(ftp, "nr.png")))
         main.Close()
     End Sub
