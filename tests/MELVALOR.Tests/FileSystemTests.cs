@@ -2,6 +2,8 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Net;
+using System.Net.Sockets;
 using MELVALOR.IO;
 using MELVALOR.Net;
 using Xunit;
@@ -89,6 +91,37 @@ public class FileSystemTests
             Assert.False(missing.Exists);
             Assert.Throws<FileNotFoundException>(() => missing.Length);
             Assert.False(new FtpDirectory(ftp.Client, ftp.Dir + "none").Exists);
+        }
+    }
+
+    [Fact]
+    public void AFailedParentListingThrowsInsteadOfGivingNoStatus()
+    {
+        using (FtpServer ftp = new FtpServer())
+        {
+            Directory.CreateDirectory(ftp.Local("sub"));
+            TcpListener taken = new TcpListener(IPAddress.Loopback, 0);
+            taken.Start();
+            int port = ((IPEndPoint)taken.LocalEndpoint).Port;
+            FtpClient client = new FtpClient(new BasicFtpLogon(FtpServer.User, FtpServer.Password), IPAddress.Loopback, 21, new PortEntry(port, port));
+            client.ConnectionMode = ConnectionModes.Active;
+            Assert.True(client.Connect());
+
+            Assert.Throws<ActivePortOpenException>(() => new FtpDirectory(client, ftp.Dir + "sub").CreationTime);
+            client.Close();
+            taken.Stop();
+        }
+    }
+
+    [Fact]
+    public void ARecursiveNlstWithoutOptionsStillAsksForRecursion()
+    {
+        using (FtpServer ftp = new FtpServer())
+        {
+            ftp.Client.ListType = ListType.NLSTExtend;
+            ftp.Client.NLSTCommandOption = "";
+            new FtpDirectory(ftp.Client, ftp.Dir).GetFiles();
+            Assert.Contains("NLST -R " + ftp.Dir + "\r\n", ftp.Sent.ToString());
         }
     }
 

@@ -56,6 +56,12 @@ public class RuleTests
         Assert.Equal((ResponseNumbers)230, response.LastCodeNumber);
         Assert.Equal("Welcome\r\nMore\r\nLogged in.\r\n", response.GetMessage(230));
         Assert.Equal("230-Welcome\r\n230-More\r\n230 Logged in.\r\n", response.MessageText);
+
+        // Inner lines without a code, blank or short ones too, are kept whole.
+        response = new ResponseCode();
+        rest = "220-Welcome\r\n to the server\r\n\r\nab\r\n220 Ready\r\n";
+        while (rest.Length > 0) rest = response.ResponseCheck(rest, "\r\n");
+        Assert.Equal("Welcome\r\n to the server\r\n\r\nab\r\nReady\r\n", response.GetMessage(220));
     }
 
     [Fact]

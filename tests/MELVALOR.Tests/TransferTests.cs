@@ -1,6 +1,15 @@
+using System;
+using System.Diagnostics;
 using System.IO;
+using System.Linq;
+using System.Net;
+using System.Net.Sockets;
+using System.Text;
+using System.Threading;
 using MELVALOR.Net;
+using MELVALOR.Net.Command;
 using Xunit;
+using FtpDirectory = MELVALOR.IO.DirectoryInfo;
 using FtpFile = MELVALOR.IO.FileInfo;
 
 public class TransferTests
@@ -58,9 +67,61 @@ public class TransferTests
             File.Delete(copy);
             file.WriteTo(copy);
             Assert.Equal(data, File.ReadAllBytes(copy));
+            File.WriteAllBytes(copy, new byte[300000]);
+            file.WriteTo(copy);
+            Assert.Equal(data, File.ReadAllBytes(copy));
 
-            Assert.Equal(5L * data.Length, ftp.Client.ReceiveDataLength);
+            Assert.Equal(6L * data.Length, ftp.Client.ReceiveDataLength);
             File.Delete(copy);
         }
+    }
+
+    /// <summary>A server that answers 125, not 150, when the data connection is open: ftpd125.py.</summary>
+    [Fact]
+    public void AServerThatAnswers125ListsDownloadsAndUploads()
+    {
+        string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+        Directory.CreateDirectory(dir);
+        TcpListener free = new TcpListener(IPAddress.Loopback, 0);
+        free.Start();
+        int port = ((IPEndPoint)free.LocalEndpoint).Port;
+        free.Stop();
+        Process server = Process.Start(new ProcessStartInfo("/bin/sh", "-c \"exec /usr/bin/python3 " + Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ftpd125.py") + " " + port + " " + dir
+            + " " + FtpServer.User + " " + FtpServer.Password + " 2>/dev/null\"") { UseShellExecute = false });
+        try
+        {
+            FtpClient client = FtpServer.NewClient(FtpServer.Password, port);
+            StringBuilder received = new StringBuilder();
+            client.MessageReceive += (s, e) => { lock (received) received.Append(e.Message); };
+            for (int i = 0; i < 100 && !Connects(client); i++) Thread.Sleep(100);
+            File.WriteAllText(Path.Combine(dir, "a.txt"), "hello");
+            byte[] data = FtpServer.Data(100000, 3);
+
+            new FtpFile(client, "/up.bin").ReadFrom(new MemoryStream(data));
+            MemoryStream read = new MemoryStream();
+            new FtpFile(client, "/a.txt").WriteTo(read);
+            string[] listed = new FtpDirectory(client, "/").GetFiles().Select(f => f.Name).OrderBy(n => n).ToArray();
+            NLSTLoader names = new NLSTLoader(client.GetConnectionCommand(), client.NLSTCommandOption, false, "/", new ListCache());
+            client.AddCommand(names);
+            client.Close();
+
+            Assert.Equal(data, File.ReadAllBytes(Path.Combine(dir, "up.bin")));
+            Assert.Equal("hello", Encoding.ASCII.GetString(read.ToArray()));
+            Assert.Equal(new[] { "a.txt", "up.bin" }, listed);
+            Assert.False(names.CommandError);
+            Assert.Contains("a.txt", names.Data);
+            Assert.Equal(4, received.ToString().Split('\n').Count(line => line.StartsWith("125 ")));
+        }
+        finally
+        {
+            server.Kill();
+            Directory.Delete(dir, true);
+        }
+    }
+
+    static bool Connects(FtpClient client)
+    {
+        try { return client.Connect(); }
+        catch (ServerConnectException) { return false; }
     }
 }

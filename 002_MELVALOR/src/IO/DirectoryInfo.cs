@@ -105,8 +105,8 @@ namespace MELVALOR.IO
 			else
 				this.FullPath = Path + MELVALOR.IO.Path.DirectorySeparatorChar;
 
-			//\\を\に変更する
-			string Separator = System.IO.Path.DirectorySeparatorChar.ToString();
+			//連続する/を1つにする
+			string Separator = MELVALOR.IO.Path.DirectorySeparatorChar.ToString();
 			string SeparatorPair = Separator + Separator;
 			while(FullPath.IndexOf(SeparatorPair) != -1){
 				FullPath = FullPath.Replace(SeparatorPair,Separator);
@@ -174,6 +174,19 @@ namespace MELVALOR.IO
 			ListCommandBase ListCommand = FtpClient.GetListCommand(Parent.FullPath);
 
 			FtpClient.AddCommand(ListCommand);
+
+			if(ListCommand.CommandError){
+				switch (ListCommand.ErrorException._ResponseNumber) {
+					case ResponseNumbers.ResponseTimeOut:
+						throw new ResposeTimeOutException();
+					case ResponseNumbers.ActivePortOpenError:
+						throw new ActivePortOpenException();
+					case ResponseNumbers.DataConnectionError:
+						throw new ServerConnectException();
+					default:
+						throw ListCommand.ErrorException;
+				}
+			}
 
 			foreach(ListData Data in FtpClient.ListDataLoader.GetDatas(ListCommand.Data)){
 				if(Data == null)continue;

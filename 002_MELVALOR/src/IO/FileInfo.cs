@@ -114,7 +114,7 @@ namespace MELVALOR.IO
 			this.FullPath = FileName;
 			this._TransferType = MELVALOR.Net.TransferTypes.BINARY;
 			{
-				string Separator = System.IO.Path.DirectorySeparatorChar.ToString();
+				string Separator = MELVALOR.IO.Path.DirectorySeparatorChar.ToString();
 				string SeparatorPair = Separator + Separator;
 				while(FullPath.IndexOf(SeparatorPair) != -1){
 					FullPath = FullPath.Replace(SeparatorPair,Separator);
@@ -285,11 +285,13 @@ namespace MELVALOR.IO
 		public void WriteTo(string path){
 			System.IO.FileInfo WriteFile = new System.IO.FileInfo(path);
 			
-			// OpenWrite does not truncate, so a longer existing file keeps its old bytes after the
-			// new ones.
-			System.IO.Stream WriteStream = WriteFile.OpenWrite();
-			this.WriteTo(WriteStream);
-			WriteStream.Close();
+			// FileMode.Create truncates an existing file, so no old bytes stay after the new ones.
+			System.IO.Stream WriteStream = WriteFile.Open(FileMode.Create,FileAccess.Write);
+			try{
+				this.WriteTo(WriteStream);
+			}finally{
+				WriteStream.Close();
+			}
 		}
 
 		/// <summary>
@@ -309,11 +311,16 @@ namespace MELVALOR.IO
 		/// <param name="path">送信するファイル</param>
 		public void ReadFrom(string path){
 			System.IO.FileInfo ReadFile = new System.IO.FileInfo(path);
-			// A missing local file is skipped silently, and nothing is uploaded.
+			// A missing local file throws, and nothing is uploaded.
 			if(ReadFile.Exists){
 				System.IO.Stream ReadStream = ReadFile.OpenRead();
-				this.ReadFrom(ReadStream);
-				ReadStream.Close();
+				try{
+					this.ReadFrom(ReadStream);
+				}finally{
+					ReadStream.Close();
+				}
+			}else{
+				throw new System.IO.FileNotFoundException("ファイル " + path + " が見つかりません。",path);
 			}
 		}
 

@@ -21,8 +21,8 @@ namespace MELVALOR.IO
 		/// _safe_
 		/// </summary>
 		public static string Combine(string path1, string path2){
-			// This uses the local platform's Path, so on Windows the result may join with '\\'.
-			return System.IO.Path.Combine(path1,path2);
+			// The local platform's separator, '\\' on Windows, is turned into DirectorySeparatorChar.
+			return System.IO.Path.Combine(path1,path2).Replace(System.IO.Path.DirectorySeparatorChar,DirectorySeparatorChar);
 		}
 
 		/// <summary>

@@ -151,6 +151,7 @@ namespace MELVALOR.Net
             }
             catch (SocketException)
             {
+                this._Socket.Close();
                 throw new ServerConnectException();
             }
 
@@ -170,7 +171,9 @@ namespace MELVALOR.Net
         /// </summary>
         public void Close()
         {
-			if (this._Socket != null && this._Socket.Connected)
+			// Connected is false once the server has dropped the connection; the socket is still
+			// closed then.
+			if (this._Socket != null)
 			{
 				this._Socket.Close();
 				this._Socket = null;

@@ -502,7 +502,9 @@ namespace MELVALOR.Net
         private void SendKeepAliveCommand()
         {
             MELVALOR.Net.Command.NOOP cmd = new MELVALOR.Net.Command.NOOP();
-            _Connection.AddCommand(cmd);
+            // Close may clear _Connection on another thread at any moment, so it is read once.
+            Connection connection = _Connection;
+            if (connection != null) connection.AddCommand(cmd);
         }
 		#endregion
 	}

@@ -14,6 +14,8 @@ namespace MELVALOR.Net.Command
         private string _ReceiveStr = string.Empty;
         private const string ENDCODE1 = "\r\n";
         private const int _ReceiveBlockSize = 10240; // 10KByte
+        // Keeps the bytes of a character split across two reads until its rest arrives.
+        private readonly Decoder _Decoder = Const.DefaultDencoding.GetDecoder ();
 
         private MessageReceiveHandler MessageReceiveEvent;
         private MessageSendHandler MessageSendEvent;
@@ -291,10 +293,11 @@ namespace MELVALOR.Net.Command
             try
             {
                 // One read takes up to 10240 bytes. A multibyte character split across two reads
-                // is decoded separately in each part.
+                // is decoded once its second part arrives.
                 int length = this._Socket.Receive ( ReadBuffer );
-                data = Const.DefaultDencoding.GetString (
-                    ReadBuffer , 0 , length );
+                char[] chars = new char[ this._Decoder.GetCharCount ( ReadBuffer , 0 , length ) ];
+                this._Decoder.GetChars ( ReadBuffer , 0 , length , chars , 0 );
+                data = new string ( chars );
                 this.OnMessageReceive ( new MessageArgs (
                     data , MessageTypes.Receive ) );
             }

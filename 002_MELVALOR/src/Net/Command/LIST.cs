@@ -44,8 +44,9 @@ namespace MELVALOR.Net.Command
             this.Send ( command );
             switch ( this._Response.LastCodeNumber )
             {
-                // 150 means the server is opening the data connection. The reply state is cleared
+                // 125 or 150 means the server is starting the transfer. The reply state is cleared
                 // so that the later wait sees only the completion reply.
+                case ResponseNumbers.Code_125:
                 case ResponseNumbers.Code_150:
                     this._Response.Clear ();
                     // The data connection must be read to the end before waiting for 226, because

@@ -47,6 +47,7 @@ namespace MELVALOR.Net.Command
             this.Send ( command );
             switch ( this._Response.LastCodeNumber )
             {
+                case ResponseNumbers.Code_125:
                 case ResponseNumbers.Code_150:
                     this._Response.Clear ();
                     // The data connection is read to the end before the 226 completion reply is

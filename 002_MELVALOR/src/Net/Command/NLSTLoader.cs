@@ -31,9 +31,9 @@ namespace MELVALOR.Net.Command
             if ( Comeback )
             {
                 // Comeback appends "R" to the option letters, which asks for a recursive listing;
-                // ListCache splits the result into path blocks.
+                // ListCache splits the result into path blocks. With no options it becomes "-R".
                 this._Nlst = new NLST (
-                    connection , Option + "R" , Path );
+                    connection , ( string.IsNullOrEmpty ( Option ) ? "-" : Option ) + "R" , Path );
             }
             else
             {

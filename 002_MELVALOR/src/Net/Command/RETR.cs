@@ -36,8 +36,8 @@ namespace MELVALOR.Net.Command
         /// </summary>
 		protected override bool CommandExecution()
 		{
-			// The reply to RETR is read by Send; only a 150 opens the data transfer, every other
-			// code ends the command as a failure.
+			// The reply to RETR is read by Send; only a 125 or 150 opens the data transfer, every
+			// other code ends the command as a failure.
 			string SendCommand = "RETR " + this._FileName;
 			Send(SendCommand);
 
@@ -53,8 +53,9 @@ namespace MELVALOR.Net.Command
 				default:
 					base._ErrorException = new CommandException(base._Response, SendCommand);
 					return false;
+				case ResponseNumbers.Code_125:
 				case ResponseNumbers.Code_150:
-					// The 150 reply is cleared so the next LastCodeNumber reflects only the
+					// The 125 or 150 reply is cleared so the next LastCodeNumber reflects only the
 					// completion reply, not the preliminary one.
 					this._Response.Clear();
 					// Blocks until the server closes the data connection, so the whole file is in

@@ -146,6 +146,7 @@ namespace MELVALOR.Net.Command
                 buffer = buffer.Substring ( linetext.Length );
                 int code;
                 bool noendmessage;
+                string message;
                 if ( NumberStringCheck ( linetext , 0 , 3 ) )
                 {
                     code = int.Parse ( linetext.Substring ( 0 , 3 ) );
@@ -153,6 +154,8 @@ namespace MELVALOR.Net.Command
                     // digits throws, because index 3 is the line ending's '\r'... only when length
                     // allows; "200\r\n" gives '\r' there, which is fine.
                     noendmessage = ( '-' == linetext [ 3 ] );
+                    // The code and the character after it are dropped from the message.
+                    message = linetext.Substring ( 4 );
                 }
                 else
                 {
@@ -161,10 +164,9 @@ namespace MELVALOR.Net.Command
                     code = ( ( Response ) this._Messages [
                         this._Messages.Count - 1 ] ).Code;
                     noendmessage = true;
+                    // A continuation line without a code is kept whole.
+                    message = linetext;
                 }
-                // The first four characters are dropped even on continuation lines, so text
-                // without a code loses its first four characters.
-                string message = linetext.Substring ( 4 );
                 Response newResponse = new Response ( code );
                 foreach ( Response response in this._Messages )
                 {

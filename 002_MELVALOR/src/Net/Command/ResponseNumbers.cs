@@ -6,6 +6,10 @@ namespace MELVALOR.Net.Command
     internal enum ResponseNumbers
     {
 		/// <summary>
+		/// データコネクションは既に開いている、データのやり取りを開始
+		/// </summary>
+		Code_125=125,
+		/// <summary>
 		/// ファイルステータスが良好、データのやり取りを開始
 		/// </summary>
 		Code_150=150,

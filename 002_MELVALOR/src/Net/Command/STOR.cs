@@ -36,7 +36,7 @@ namespace MELVALOR.Net.Command
         /// </summary>
 		protected override bool CommandExecution()
 		{
-			// Only a 150 opens the upload; 553 gets a message naming the file, other codes a
+			// Only a 125 or 150 opens the upload; 553 gets a message naming the file, other codes a
 			// generic error.
 			string SendCommand = "STOR " + this._FileName;
 			Send(SendCommand);
@@ -53,6 +53,7 @@ namespace MELVALOR.Net.Command
 				default:
 					this._ErrorException = new CommandException(this._Response, SendCommand);
 					return false;
+				case ResponseNumbers.Code_125:
 				case ResponseNumbers.Code_150:
 					// Cleared so the following check sees only the reply sent after the data
 					// connection closes.

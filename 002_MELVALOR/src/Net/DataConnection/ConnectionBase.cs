@@ -126,24 +126,31 @@ namespace MELVALOR.Net.DataConnection
 		{
 			this.Connect();
 
-			if (this._Connected)
+			try
 			{
-				// One 200 KB buffer is reused for every read, and each chunk raises DataReceive
-				// with the bytes actually read.
-				byte[] Data = new byte[204800];
-				while (true)
+				if (this._Connected)
 				{
-					int Length = this._NetStream.Read(Data, 0, Data.Length);
-					if (Length == 0)
+					// One 200 KB buffer is reused for every read, and each chunk raises DataReceive
+					// with the bytes actually read.
+					byte[] Data = new byte[204800];
+					while (true)
 					{
-						break;
-					}
-					Stream.Write(Data, 0, Length);
+						int Length = this._NetStream.Read(Data, 0, Data.Length);
+						if (Length == 0)
+						{
+							break;
+						}
+						Stream.Write(Data, 0, Length);
 
-					this.OnDataReceive(new DataForwardArgs(Length));
+						this.OnDataReceive(new DataForwardArgs(Length));
+					}
 				}
 			}
-			this.Close();
+			finally
+			{
+				// The data socket is closed even when the transfer throws.
+				this.Close();
+			}
 		}
 
 		/// <summary>
@@ -154,26 +161,33 @@ namespace MELVALOR.Net.DataConnection
 		{
 			this.Connect();
 
-			if (this._Connected)
+			try
 			{
-				while (true)
+				if (this._Connected)
 				{
-					// A zero-length read from the source ends the upload, so an empty stream sends
-					// no data.
-					byte[] Data = new byte[204800];
-					int Length = Stream.Read(Data, 0, Data.Length);
-
-					if (Length == 0)
+					while (true)
 					{
-						break;
+						// A zero-length read from the source ends the upload, so an empty stream sends
+						// no data.
+						byte[] Data = new byte[204800];
+						int Length = Stream.Read(Data, 0, Data.Length);
+
+						if (Length == 0)
+						{
+							break;
+						}
+
+						this._NetStream.Write(Data, 0, Length);
+
+						this.OnDataSend(new DataForwardArgs(Length));
 					}
-
-					this._NetStream.Write(Data, 0, Length);
-
-					this.OnDataSend(new DataForwardArgs(Length));
 				}
 			}
-			this.Close();
+			finally
+			{
+				// The data socket is closed even when the transfer throws.
+				this.Close();
+			}
 		}
 		#endregion
 
