@@ -4,9 +4,9 @@
 # the cover-image server, reached through http_proxy.
 set -eu
 root="$(cd "$(dirname "$0")" && pwd)"
-bin="$root/001_NowBook/src/bin/Debug/net48"
+bin="$root/src/NowBook/bin/Debug/net48"
 port="${NOWBOOK_COVER_PORT:-18089}"
-dotnet build "$root/001_NowBook/src/NowBook.vbproj" -nologo -v quiet
+dotnet build "$root/src/NowBook/NowBook.vbproj" -nologo -v quiet
 mkdir -p "${NOWBOOK_COVERS:=$bin/covers}"
 python3 "$root/stubs/coverserver.py" "$port" "$NOWBOOK_COVERS" &
 cover=$!
