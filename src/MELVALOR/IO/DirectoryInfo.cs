@@ -264,17 +264,17 @@ namespace MELVALOR.IO
 				throw new System.IO.IOException("ディレクトリはすでに存在します。");
 			}
 
-			MKD SendtCommand = new MKD(FullPath);
-			FtpClient.AddCommand(SendtCommand);
+			MKD SendCommand = new MKD(FullPath);
+			FtpClient.AddCommand(SendCommand);
 
-			if(SendtCommand.CommandError){
-				switch(SendtCommand.ErrorException._ResponseNumber){
+			if(SendCommand.CommandError){
+				switch(SendCommand.ErrorException._ResponseNumber){
 					case ResponseNumbers.Code_550:
 						throw new System.IO.IOException("親ディレクトリ存在しない、又はアクセス権がありません");
 					case ResponseNumbers.ResponseTimeOut:
 						throw new ResposeTimeOutException();
 					default:
-						throw SendtCommand.ErrorException;
+						throw SendCommand.ErrorException;
 				}
 			}
 			// A newly made directory is known to be empty, so that is cached directly.

@@ -327,11 +327,11 @@ namespace MELVALOR.IO
 		//ファイル情報ベースから、ファイルを取得
 		private void GetFileData(System.IO.Stream WriteStream){
 			TYPE SendTypeCommand = new TYPE(this._TransferType);
-			ConnectionCommandBase PasvGetCommand = FtpClient.GetConnectionCommand();
-			RETR SendCommand = new RETR(PasvGetCommand,FullPath,WriteStream);
+			ConnectionCommandBase ConnectionCommand = FtpClient.GetConnectionCommand();
+			RETR SendCommand = new RETR(ConnectionCommand,FullPath,WriteStream);
 			// TYPE, the data connection command and RETR are sent as one pack in this order, so
 			// the transfer type is set before the data moves.
-			CommandPack SendPack = new CommandPack(SendTypeCommand,PasvGetCommand,SendCommand);
+			CommandPack SendPack = new CommandPack(SendTypeCommand,ConnectionCommand,SendCommand);
 			FtpClient.AddCommand(SendPack);
 
 			if(SendPack.CommandError){				
@@ -350,9 +350,9 @@ namespace MELVALOR.IO
 
 		internal void SaveFileData(System.IO.Stream Stream){
 			TYPE SendTypeCommand = new TYPE(this._TransferType);
-			ConnectionCommandBase PasvGetCommand = FtpClient.GetConnectionCommand();
-			STOR SendCommand = new STOR(PasvGetCommand,FullPath,Stream);
-			CommandPack SendPack = new CommandPack(SendTypeCommand,PasvGetCommand,SendCommand);
+			ConnectionCommandBase ConnectionCommand = FtpClient.GetConnectionCommand();
+			STOR SendCommand = new STOR(ConnectionCommand,FullPath,Stream);
+			CommandPack SendPack = new CommandPack(SendTypeCommand,ConnectionCommand,SendCommand);
 			FtpClient.AddCommand(SendPack);
 			
 			if(SendPack.CommandError){	

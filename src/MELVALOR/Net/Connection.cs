@@ -104,9 +104,9 @@ namespace MELVALOR.Net
         }
 
         /// <summary>
-        /// FTPサーバーとの接続先ポート番号を取得します
+        /// FTPサーバーとの接続に使っている自身のIP情報を取得します
         /// </summary>
-		public IPEndPoint IPEndPort
+		public IPEndPoint LocalEndPoint
 		{
             get { return (IPEndPoint)this._Socket.LocalEndPoint; }
 		}

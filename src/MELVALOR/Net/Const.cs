@@ -7,6 +7,6 @@ namespace MELVALOR.Net
 		/// <summary>
 		/// Default encoding for text exchanged with the server, obtained by name from the platform.
 		/// </summary>
-		public static System.Text.Encoding DefaultDencoding = System.Text.Encoding.GetEncoding("sjis");
+		public static System.Text.Encoding DefaultEncoding = System.Text.Encoding.GetEncoding("sjis");
 	}
 }

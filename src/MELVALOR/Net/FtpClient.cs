@@ -264,7 +264,7 @@ namespace MELVALOR.Net
 
                 // The greeting text returned by the server is passed to the logon command below so
                 // it can react to the first reply.
-                string TestConnectMessages = _Connection.Connect();
+                string ConnectionResponse = _Connection.Connect();
 
                 // Set before logon because AddCommand and Close both check this flag; a failed
                 // logon then runs the full Close path, including QUIT and ConnectionClosed.
@@ -275,7 +275,7 @@ namespace MELVALOR.Net
                 _FtpLogon.Initialize();
 
                 //ログオンコマンド送信
-                MELVALOR.Net.Command.Logon cmd1= new MELVALOR.Net.Command.Logon(_FtpLogon, TestConnectMessages);
+                MELVALOR.Net.Command.Logon cmd1= new MELVALOR.Net.Command.Logon(_FtpLogon, ConnectionResponse);
                 MELVALOR.Net.Command.CommandBase[] cmds = new MELVALOR.Net.Command.CommandBase[]{cmd1};
                 foreach(MELVALOR.Net.Command.CommandBase cmd in cmds)
                 {
@@ -355,27 +355,27 @@ namespace MELVALOR.Net
 
             // Example: "/a/b/" and "/a/b" both end with parent "/a/", so the listing of "/a/b" and
             // of its parent "/a/" are dropped from the cache.
-            string parenPath;
+            string parentPath;
             //PATH文字列の末尾にディレクトリ区切り文字がある場合は考慮しない
             if (Path[Path.Length - 1] == MELVALOR.IO.Path.DirectorySeparatorChar)
             {
-                parenPath = Path.Substring(0, Path.Length - 1);
+                parentPath = Path.Substring(0, Path.Length - 1);
             }
             else
             {
-                parenPath = Path;
+                parentPath = Path;
             }
             //ルートディレクトリの場合、ここで終了。
-            if (parenPath.Length == 0)
+            if (parentPath.Length == 0)
             {
                 // Path "/" trims to an empty string and has no parent to clear.
                 return;
             }
             //親フォルダのパスを取得
-            parenPath = parenPath.Substring(0, parenPath.LastIndexOf(MELVALOR.IO.Path.DirectorySeparatorChar) + 1);
+            parentPath = parentPath.Substring(0, parentPath.LastIndexOf(MELVALOR.IO.Path.DirectorySeparatorChar) + 1);
 
             //一つ上の階層の一覧取得キャッシュを削除
-            _ListCache.Clear(parenPath);
+            _ListCache.Clear(parentPath);
         }
 
         /// <summary>
@@ -391,7 +391,7 @@ namespace MELVALOR.Net
 				case ConnectionModes.Active :
 					// Active mode draws the next local port from the shared PortEntry and
 					// advertises the control connection's address.
-					cmd = new MELVALOR.Net.Command.PORT(_PortEntry, _Connection.IPEndPort.Address);
+					cmd = new MELVALOR.Net.Command.PORT(_PortEntry, _Connection.LocalEndPoint.Address);
 					break;
 				case ConnectionModes.Passive :
 					cmd = new MELVALOR.Net.Command.PASV();

@@ -34,7 +34,7 @@ namespace MELVALOR.IO.Cache
 		/// <summary>
 		/// キャッシュの有効時間を更新します。
 		/// </summary>
-		protected void ValidityTimeUpDate(){
+		protected void ValidityTimeUpdate(){
 			// The interval is in seconds and is counted from the moment of the update, so each
 			// update restarts the full window.
 			_ValidityTime = DateTime.Now.AddSeconds(_CacheValidityInterval);

@@ -50,7 +50,7 @@ namespace MELVALOR.IO.Cache
 			_Directories = NewDirectories;
 			// The expiry is restarted after both lists are stored, so the cache never reports
 			// valid with only one list replaced.
-			ValidityTimeUpDate();
+			ValidityTimeUpdate();
 		}
 	}
 }

@@ -29,7 +29,7 @@ namespace MELVALOR.IO.Cache
 			// A stored false is cached as well, so a missing path is not checked again until the
 			// interval runs out.
 			_Exists = Exists;
-			ValidityTimeUpDate();
+			ValidityTimeUpdate();
 		}
 
 		/// <summary>

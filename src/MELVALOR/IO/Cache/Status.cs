@@ -72,7 +72,7 @@ namespace MELVALOR.IO.Cache
 			_Date = Date;
 			_Length = Length;
 			// The expiry is restarted only after every field is written.
-			ValidityTimeUpDate();
+			ValidityTimeUpdate();
 		}
 	}
 }

@@ -12,10 +12,10 @@ namespace MELVALOR.Net.Command
     CommandBase
     {
         private string _ReceiveStr = string.Empty;
-        private const string ENDCODE1 = "\r\n";
+        private const string ENDCODE = "\r\n";
         private const int _ReceiveBlockSize = 10240; // 10KByte
         // Keeps the bytes of a character split across two reads until its rest arrives.
-        private readonly Decoder _Decoder = Const.DefaultDencoding.GetDecoder ();
+        private readonly Decoder _Decoder = Const.DefaultEncoding.GetDecoder ();
 
         private MessageReceiveHandler MessageReceiveEvent;
         private MessageSendHandler MessageSendEvent;
@@ -219,7 +219,7 @@ namespace MELVALOR.Net.Command
         {
             // The log text gets the same line ending, so event consumers always receive whole
             // lines.
-            string str = Message + ENDCODE1;
+            string str = Message + ENDCODE;
             if ( LogMessage == null )
             {
                 this.OnMessageSend (
@@ -228,9 +228,9 @@ namespace MELVALOR.Net.Command
             else
             {
                 this.OnMessageSend ( new MessageArgs (
-                    LogMessage + ENDCODE1 , MessageTypes.Send ) );
+                    LogMessage + ENDCODE , MessageTypes.Send ) );
             }
-            byte[] writeBuffer = Const.DefaultDencoding.GetBytes ( str );
+            byte[] writeBuffer = Const.DefaultEncoding.GetBytes ( str );
             try
             {
                 // A socket failure on send is swallowed; the following wait then ends through the
@@ -245,7 +245,7 @@ namespace MELVALOR.Net.Command
             // Text left over from the previous reply is parsed first, so a reply already in the
             // buffer is returned without reading the socket.
             this._ReceiveStr = this._Response.ResponseCheck (
-                this._ReceiveStr , ENDCODE1 );
+                this._ReceiveStr , ENDCODE );
             if ( 0 < this._Response.Count ) { return true; }
 
             int checkpoint = 0;
@@ -273,7 +273,7 @@ namespace MELVALOR.Net.Command
                     {
                         checkpoint = this._ReceiveStr.Length;
                         this._ReceiveStr = this._Response.ResponseCheck (
-                            this._ReceiveStr , ENDCODE1 );
+                            this._ReceiveStr , ENDCODE );
                         if ( 0 < this._Response.Count ) { return true; }
                     }
                 }

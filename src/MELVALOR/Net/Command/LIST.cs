@@ -18,7 +18,7 @@ namespace MELVALOR.Net.Command
         /// </summary>
         public String Data
         {
-            get { return Const.DefaultDencoding.GetString ( this._LoadData.ToArray () ); }
+            get { return Const.DefaultEncoding.GetString ( this._LoadData.ToArray () ); }
         }
 
         /// <summary>

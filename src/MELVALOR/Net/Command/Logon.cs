@@ -41,15 +41,15 @@ namespace MELVALOR.Net.Command
             {
                 // The loop ends if there is no reply text to hand to the implementation.
                 if ( connectionMessage == null ) { return false; }
-                string endMessage , logMessage;
+                string sendMessage , logMessage;
                 if ( ! this._FtpLogon.Connection (
-                    connectionMessage , out endMessage , out logMessage ) )
+                    connectionMessage , out sendMessage , out logMessage ) )
                 { break; }
                 // The reply state is cleared before each send, so MessageText holds only the reply
                 // to this step.
                 this._Response.Clear ();
-                // logMessage is the text that appears in the log instead of endMessage.
-                if ( ! this.Send ( endMessage , logMessage ) )
+                // logMessage is the text that appears in the log instead of sendMessage.
+                if ( ! this.Send ( sendMessage , logMessage ) )
                 {
                     this._ErrorException = new CommandException (
                         this._Response

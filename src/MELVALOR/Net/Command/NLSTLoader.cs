@@ -24,13 +24,13 @@ namespace MELVALOR.Net.Command
         /// 使用するキャッシュインスタンス
         /// </param>
         public NLSTLoader ( ConnectionCommandBase Connection , string Option
-            , bool Comeback , string Path , ListCache Cache )
+            , bool Recursive , string Path , ListCache Cache )
             : base ( Path , Cache )
         {
             ConnectionCommandBase connection = Connection;
-            if ( Comeback )
+            if ( Recursive )
             {
-                // Comeback appends "R" to the option letters, which asks for a recursive listing;
+                // A recursive listing appends "R" to the option letters;
                 // ListCache splits the result into path blocks. With no options it becomes "-R".
                 this._Nlst = new NLST (
                     connection , ( string.IsNullOrEmpty ( Option ) ? "-" : Option ) + "R" , Path );
