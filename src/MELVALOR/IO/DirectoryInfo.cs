@@ -331,9 +331,8 @@ namespace MELVALOR.IO
 				}
 			}
 
-			string SendPath = FullPath;
 			{
-				RMD SendCommand = new RMD(SendPath);
+				RMD SendCommand = new RMD(FullPath);
 				FtpClient.AddCommand(SendCommand);
 
 				if(SendCommand.CommandError){

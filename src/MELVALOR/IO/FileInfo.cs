@@ -57,8 +57,7 @@ namespace MELVALOR.IO
 			get {
 				int Index = FullPath.LastIndexOf(MELVALOR.IO.Path.DirectorySeparatorChar);
 				// The result keeps the trailing separator, e.g. "/a/b.txt" gives "/a/".
-				string Code = FullPath.Substring(0,Index + 1);
-				return Code;
+				return FullPath.Substring(0,Index + 1);
 			}
 		}
 

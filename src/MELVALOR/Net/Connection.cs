@@ -320,7 +320,6 @@ namespace MELVALOR.Net
         /// </summary>
 		private void Command_MessageSend(object sender, MessageArgs e)
 		{
-			CommandBase currentCommand = (CommandBase)sender;
 			this._MessageLog.Enqueue(e);
 		}
 
@@ -329,7 +328,6 @@ namespace MELVALOR.Net
         /// </summary>
 		private void Command_MessageReceive(object sender, MessageArgs e)
 		{
-			CommandBase currentCommand = (CommandBase)sender;
 			this._MessageLog.Enqueue(e);
 		}
 	}

@@ -25,11 +25,10 @@ namespace MELVALOR.Net.Command
         public LISTLoader ( ConnectionCommandBase Connection , string Path , ListCache Cache )
             : base ( Path , Cache )
         {
-            ConnectionCommandBase connection = Connection;
-            this._List = new LIST ( connection , Path );
+            this._List = new LIST ( Connection , Path );
             // The data connection command must run before LIST, which reads from the connection it
             // created.
-            this.AddCommand ( connection );
+            this.AddCommand ( Connection );
             this.AddCommand ( this._List );
         }
 

@@ -27,20 +27,19 @@ namespace MELVALOR.Net.Command
             , bool Recursive , string Path , ListCache Cache )
             : base ( Path , Cache )
         {
-            ConnectionCommandBase connection = Connection;
             if ( Recursive )
             {
                 // A recursive listing appends "R" to the option letters;
                 // ListCache splits the result into path blocks. With no options it becomes "-R".
                 this._Nlst = new NLST (
-                    connection , ( string.IsNullOrEmpty ( Option ) ? "-" : Option ) + "R" , Path );
+                    Connection , ( string.IsNullOrEmpty ( Option ) ? "-" : Option ) + "R" , Path );
             }
             else
             {
-                this._Nlst = new NLST ( connection , Option , Path );
+                this._Nlst = new NLST ( Connection , Option , Path );
             }
             // The connection command must run before NLST.
-            this.AddCommand ( connection );
+            this.AddCommand ( Connection );
             this.AddCommand ( this._Nlst );
         }
 

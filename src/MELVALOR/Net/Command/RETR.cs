@@ -63,7 +63,7 @@ namespace MELVALOR.Net.Command
 					this._ConnectionCommand.Connection.DataLoad(this._LoadData);
 					// A null command sends nothing and only waits for the completion reply that
 					// follows the transfer.
-					Send((string)null);
+					Send(null);
 					switch (base._Response.LastCodeNumber)
 					{
 						// 226 means the server finished sending; only then is the download counted

@@ -61,7 +61,7 @@ namespace MELVALOR.Net.Command
 					// Returns after the whole source stream is written and the data connection is
 					// closed, which the server needs to finish storing.
 					this._ConnectionCommand.Connection.DataSave(this._SaveData);
-					Send((string)null);
+					Send(null);
 					switch (this._Response.LastCodeNumber)
 					{
 						// 226 confirms the server received the complete upload.
