@@ -73,18 +73,12 @@ Public Class Form2
 #End Region
 
     Public Function GetINIValue(ByVal Section As String, ByVal KEY As String, ByVal Def As String, ByVal ININame As String) As String
-        '戻り値を受け取るための変数
-        Dim ret As String
-        Dim R As UInteger
-
         '文字列を取得するためのバッファを確保
         Dim Buf As New System.Text.StringBuilder(256)
         'iniファイルから文字列を取得
-        R = GetPrivateProfileString(Section, KEY, Def, Buf, Convert.ToUInt32(Buf.Capacity), ININame)
-        '結果をStirng型として受け取る
-        ret = Buf.ToString()
-
-        Return ret
+        GetPrivateProfileString(Section, KEY, Def, Buf, Convert.ToUInt32(Buf.Capacity), ININame)
+        '結果をString型として返す
+        Return Buf.ToString()
     End Function
 
     Public Function SetINIValue(ByVal Section As String, ByVal KEY As String, ByVal Value As String, ByVal ININame As String) As Boolean
@@ -116,12 +110,8 @@ Public Class Form2
     ''' </summary>
     Private Sub Form2_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 
-        Dim yScreen As Long
-        Dim xScreen As Long
-        yScreen = Me.Left
-        xScreen = Me.Top
-        SetINIValue("Window", "Set1PosX", CStr(yScreen), ".\NowBook.ini")
-        SetINIValue("Window", "Set1PosY", CStr(xScreen), ".\NowBook.ini")
+        SetINIValue("Window", "Set1PosX", CStr(Me.Left), ".\NowBook.ini")
+        SetINIValue("Window", "Set1PosY", CStr(Me.Top), ".\NowBook.ini")
 
     End Sub
 

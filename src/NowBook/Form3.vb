@@ -55,13 +55,10 @@ Public Class Form3
     ''' process's current directory, not the program folder.
     ''' </summary>
     Public Function GetINIValue(ByVal Section As String, ByVal KEY As String, ByVal Def As String, ByVal ININame As String) As String
-        Dim iRet As UInt32
         Dim sRet As New System.Text.StringBuilder(256)
-        Dim sPN As String
         'KEYに対応するVALUE値を取得
-        iRet = GetPrivateProfileString(Section, KEY, Def, sRet, Convert.ToUInt32(sRet.Capacity), ININame)
-        sPN = sRet.ToString
-        Return sPN
+        GetPrivateProfileString(Section, KEY, Def, sRet, Convert.ToUInt32(sRet.Capacity), ININame)
+        Return sRet.ToString
     End Function
 
     ''' <summary>
@@ -631,15 +628,11 @@ Public Class Form3
 
     ''' <summary>
     ''' Runs for OK, Cancel and the close box, so the position is saved even when the settings are
-    ''' not. The Long values are converted to text when passed to SetINIValue.
+    ''' not. Left and Top are converted to text when passed to SetINIValue.
     ''' </summary>
     Protected Overrides Sub OnClosing(ByVal e As System.ComponentModel.CancelEventArgs)
-        Dim x, y As Long
-
-        x = Me.Left
-        y = Me.Top
         ' フォームを閉じる位置の書き込み
-        SetINIValue("Window", "Set2PosX", x, ".\NowBook.ini")
-        SetINIValue("Window", "Set2PosY", y, ".\NowBook.ini")
+        SetINIValue("Window", "Set2PosX", Me.Left, ".\NowBook.ini")
+        SetINIValue("Window", "Set2PosY", Me.Top, ".\NowBook.ini")
     End Sub
 End Class
