@@ -100,14 +100,14 @@ ErrHandle:
         Dim ISBNText As String = GetINIValue("Book", "ISBN", "", ".\NowBook.ini")
         '読本評価
         Dim RateStr As String = GetINIValue("Book", "MyRate", "0", ".\NowBook.ini")
-        Dim Rate As String
+        Dim Rate As Long
         Dim DisplayRate As Long
         ' Ratings are rounded to whole numbers, so "3.6" becomes 4. Anything non-numeric or
         ' outside 0 to 5 becomes 0, which draws no stars.
         If IsNumeric(RateStr) = True Then
-            Rate = CStr(CLng(RateStr))
+            Rate = CLng(RateStr)
             If (Rate >= 0) And (Rate <= 5) Then
-                DisplayRate = CLng(Rate)
+                DisplayRate = Rate
             Else
                 DisplayRate = 0
             End If
@@ -117,8 +117,8 @@ ErrHandle:
         ' A raw "&" would start a new query parameter in the search URL, so it is turned into a
         ' space. A '"' would end the page's content attribute and a "#" the URL, so both are
         ' percent-encoded. The unreplaced text is still what gets drawn on the badge.
-        Dim ArtistUnicode As String = Replace(Replace(Replace(ArtistText, "&", " "), """", "%22"), "#", "%23")
-        Dim TitleUnicode As String = Replace(Replace(Replace(TitleText, "&", " "), """", "%22"), "#", "%23")
+        Dim ArtistKeyword As String = Replace(Replace(Replace(ArtistText, "&", " "), """", "%22"), "#", "%23")
+        Dim TitleKeyword As String = Replace(Replace(Replace(TitleText, "&", " "), """", "%22"), "#", "%23")
         Dim RateString As String
         If DisplayRate = 0 Then
             RateString = ""
@@ -137,7 +137,7 @@ ErrHandle:
         Dim Vcontent, VURL, VContentAfter, fullcontent As String
         Vcontent = "<html><head><meta http-equiv=""Refresh"" content=""0;URL="
 
-        Dim VRandom As Object = New Random()
+        Dim VRandom As New Random()
         ' Next(1, 10) returns 1 to 9. A value of 1, about one send in nine, puts the placeholder
         ' associate ID into the link instead of the configured one.
         Dim VRandomInt As Integer = VRandom.Next(1, 10)
@@ -163,14 +163,14 @@ ErrHandle:
             Else
                 VURL = "http://www.amazon.co.jp/exec/obidos/external-search/249-6679250-2772366?tag=" & AssociateText & "&mode=books-jp&encoding-string-jp=日本語&keyword="
             End If
-            If TitleUnicode <> "" Then
-                VURL &= TitleUnicode
-                If ArtistUnicode <> "" Then
-                    VURL &= "%20" + ArtistUnicode
+            If TitleKeyword <> "" Then
+                VURL &= TitleKeyword
+                If ArtistKeyword <> "" Then
+                    VURL &= "%20" + ArtistKeyword
                 End If
             Else
-                If ArtistUnicode <> "" Then
-                    VURL &= ArtistUnicode
+                If ArtistKeyword <> "" Then
+                    VURL &= ArtistKeyword
                 End If
             End If
 
@@ -185,11 +185,11 @@ ErrHandle:
         fullcontent = Vcontent & VURL & VContentAfter
 
 
-        Dim objLogWriter As StreamWriter
+        Dim HtmlWriter As StreamWriter
         ' False overwrites the previous page rather than appending to it.
-        objLogWriter = New StreamWriter(".\" & HtmlNameText, False, System.Text.Encoding.GetEncoding("Shift_JIS"))
-        objLogWriter.WriteLine(fullcontent)
-        objLogWriter.Close()
+        HtmlWriter = New StreamWriter(".\" & HtmlNameText, False, System.Text.Encoding.GetEncoding("Shift_JIS"))
+        HtmlWriter.WriteLine(fullcontent)
+        HtmlWriter.Close()
 
         Me.StatusLabel.Text = "HTML Uploading..."
         If FtpClient Is Nothing Then
@@ -329,13 +329,10 @@ ErrHandle:
     Public Function GetINIValue(ByVal Section As String, _
     ByVal KEY As String, ByVal [Def] As String, _
     ByVal ININame As String) As String
-        Dim RetVal As String
-        Dim nSize As UInt32
         Dim StrBuff As New System.Text.StringBuilder(256)
-        nSize = GetPrivateProfileString(Section, _
+        GetPrivateProfileString(Section, _
             KEY, [Def], StrBuff, Convert.ToUInt32(StrBuff.Capacity), ININame)
-        RetVal = StrBuff.ToString()
-        Return RetVal
+        Return StrBuff.ToString()
     End Function
 #End Region
 
@@ -357,24 +354,24 @@ ErrHandle:
         ' function, so the error goes to the caller.
         Dim TitleX As Long = CLng(GetINIValue("PNG", "TitleX", "40", ".\NowBook.ini"))
         Dim TitleY As Long = CLng(GetINIValue("PNG", "TitleY", "9", ".\NowBook.ini"))
-        Dim TitleMaxfontsize As Long = CLng(GetINIValue("PNG", "TitleMax", "22", ".\NowBook.ini"))
+        Dim TitleMaxBytes As Long = CLng(GetINIValue("PNG", "TitleMax", "22", ".\NowBook.ini"))
         Dim TitleDisp As Long = CLng(GetINIValue("PNG", "TitleDisp", "1", ".\NowBook.ini"))
 
         Dim DateShadow As String = GetINIValue("PNG", "DateShadow", "1", ".\NowBook.ini")
         Dim DateX As Long = CLng(GetINIValue("PNG", "DateX", "107", ".\NowBook.ini"))
         Dim DateY As Long = CLng(GetINIValue("PNG", "DateY", "47", ".\NowBook.ini"))
-        Dim DateMaxfontsize As Long = CLng(GetINIValue("PNG", "DateMax", "11", ".\NowBook.ini"))
+        Dim DateMaxBytes As Long = CLng(GetINIValue("PNG", "DateMax", "11", ".\NowBook.ini"))
         Dim DateDisp As Long = CLng(GetINIValue("PNG", "DateDisp", "1", ".\NowBook.ini"))
 
         Dim ArtistShadow As String = GetINIValue("PNG", "ArtistShadow", "0", ".\NowBook.ini")
         Dim ArtistX As Long = CLng(GetINIValue("PNG", "ArtistX", "47", ".\NowBook.ini"))
         Dim ArtistY As Long = CLng(GetINIValue("PNG", "ArtistY", "26", ".\NowBook.ini"))
-        Dim ArtistMaxfontsize As Long = CLng(GetINIValue("PNG", "ArtistMax", "18", ".\NowBook.ini"))
+        Dim ArtistMaxBytes As Long = CLng(GetINIValue("PNG", "ArtistMax", "18", ".\NowBook.ini"))
         Dim ArtistDisp As Long = CLng(GetINIValue("PNG", "ArtistDisp", "1", ".\NowBook.ini"))
 
         Dim RateX As Long = CLng(GetINIValue("PNG", "RateX", "53", ".\NowBook.ini"))
         Dim RateY As Long = CLng(GetINIValue("PNG", "RateY", "47", ".\NowBook.ini"))
-        Dim RateMaxfontsize As Long = CLng(GetINIValue("PNG", "RateMax", "0", ".\NowBook.ini"))
+        Dim RateMaxBytes As Long = CLng(GetINIValue("PNG", "RateMax", "0", ".\NowBook.ini"))
         Dim RateDisp As Long = CLng(GetINIValue("PNG", "RateDisp", "1", ".\NowBook.ini"))
         Dim RateShadow As String = GetINIValue("PNG", "RateShadow", "0", ".\NowBook.ini")
 
@@ -411,8 +408,8 @@ ErrHandle:
                 Dim myBrush As New SolidBrush(TitlecolorObj)
                 ' Max values are Shift_JIS byte limits passed to LeftB. A value of 0 or less
                 ' leaves the text uncut.
-                If TitleMaxfontsize > 0 Then
-                    Titlename = LeftB(Titlename, CLng(TitleMaxfontsize))
+                If TitleMaxBytes > 0 Then
+                    Titlename = LeftB(Titlename, TitleMaxBytes)
                 End If
                 ' The shadow is the text drawn in black, then drawn again in the chosen color 1
                 ' pixel right and 1 pixel down.
@@ -428,8 +425,8 @@ ErrHandle:
             If (artistname <> "") And ArtistDisp = 1 Then
                 Dim myFont2 As System.Drawing.Font = New System.Drawing.Font(ArtistFontName, ArtistFontSize)
                 Dim myBrush2 As New SolidBrush(ArtistcolorObj)
-                If ArtistMaxfontsize > 0 Then
-                    artistname = LeftB(artistname, CLng(ArtistMaxfontsize))
+                If ArtistMaxBytes > 0 Then
+                    artistname = LeftB(artistname, ArtistMaxBytes)
                 End If
                 If ArtistShadow = 1 Then
                     g.DrawString(artistname, myFont2, System.Drawing.Brushes.Black, ArtistX, ArtistY)
@@ -443,8 +440,8 @@ ErrHandle:
             If (Datename <> "") And DateDisp = 1 Then
                 Dim myFont3 As System.Drawing.Font = New System.Drawing.Font(DateFontName, DateFontSize)
                 Dim myBrush3 As New SolidBrush(DatecolorObj)
-                If DateMaxfontsize > 0 Then
-                    Datename = LeftB(Datename, CLng(DateMaxfontsize))
+                If DateMaxBytes > 0 Then
+                    Datename = LeftB(Datename, DateMaxBytes)
                 End If
                 If DateShadow = 1 Then
                     g.DrawString(Datename, myFont3, System.Drawing.Brushes.Black, DateX, DateY)
@@ -458,8 +455,8 @@ ErrHandle:
             If (ratename <> "") And RateDisp = 1 Then
                 Dim myFont4 As System.Drawing.Font = New System.Drawing.Font(RateFontName, RateFontSize)
                 Dim myBrush4 As New SolidBrush(RatecolorObj)
-                If RateMaxfontsize > 0 Then
-                    ratename = LeftB(ratename, CLng(RateMaxfontsize))
+                If RateMaxBytes > 0 Then
+                    ratename = LeftB(ratename, RateMaxBytes)
                 End If
                 If RateShadow = 1 Then
                     g.DrawString(ratename, myFont4, System.Drawing.Brushes.Black, RateX, RateY)
@@ -473,7 +470,7 @@ ErrHandle:
             If artflg = True Then
                 'アートワーク
                 Dim ArtworkDisp As Long = CLng(GetINIValue("PNG", "ArtworkDisp", "1", ".\NowBook.ini"))
-                If ArtworkDisp = CDbl("1") Then
+                If ArtworkDisp = 1 Then
                     Dim ArtX As Long = CLng(GetINIValue("PNG", "ArtworkX", "6", ".\NowBook.ini"))
                     Dim ArtY As Long = CLng(GetINIValue("PNG", "ArtworkY", "5", ".\NowBook.ini"))
                     Dim ArtWidth As Long = CLng(GetINIValue("PNG", "ArtworkWidth", "30", ".\NowBook.ini"))
@@ -605,10 +602,8 @@ ErrHandle:
     ''' The window position is saved on close and read back in OnLoad.
     ''' </summary>
     Protected Overrides Sub OnClosing(ByVal e As System.ComponentModel.CancelEventArgs)
-        Dim xpt As Long = Me.Left
-        Dim ypt As Long = Me.Top
-        SetINIValue("Window", "MainPosX", CStr(xpt), ".\NowBook.ini")
-        SetINIValue("Window", "MainPosY", CStr(ypt), ".\NowBook.ini")
+        SetINIValue("Window", "MainPosX", CStr(Me.Left), ".\NowBook.ini")
+        SetINIValue("Window", "MainPosY", CStr(Me.Top), ".\NowBook.ini")
     End Sub
     ''' <summary>
     ''' A nonzero API result becomes True.
@@ -651,12 +646,12 @@ ErrHandle:
         Dim ypt As String = GetINIValue("Window", "MainPosY", "10", ".\NowBook.ini")
 
         If IsNumeric(ypt) Then
-            Me.Top = CInt(CLng(ypt))
+            Me.Top = CInt(ypt)
         Else
             Me.Top = 10
         End If
         If IsNumeric(xpt) Then
-            Me.Left = CInt(CLng(xpt))
+            Me.Left = CInt(xpt)
         Else
             Me.Left = 50
         End If
