@@ -150,9 +150,8 @@ namespace MELVALOR.Net.Command
                 if ( NumberStringCheck ( linetext , 0 , 3 ) )
                 {
                     code = int.Parse ( linetext.Substring ( 0 , 3 ) );
-                    // A '-' after the code opens a multi-line reply. A line of exactly three
-                    // digits throws, because index 3 is the line ending's '\r'... only when length
-                    // allows; "200\r\n" gives '\r' there, which is fine.
+                    // A '-' after the code opens a multi-line reply. The line always ends with
+                    // LineEndCode, so index 3 exists: "200\r\n" gives '\r' there.
                     noendmessage = ( '-' == linetext [ 3 ] );
                     // The code and the character after it are dropped from the message.
                     message = linetext.Substring ( 4 );
