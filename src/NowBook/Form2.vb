@@ -15,9 +15,9 @@ Public Class Form2
             ByVal nSize As UInteger, <MarshalAs(UnmanagedType.LPStr)> ByVal lpFileName As String) As UInteger
 
     Declare Function WritePrivateProfileString Lib "kernel32" Alias _
-            "WritePrivateProfileStringA" (ByVal lpApplicationName As String, _
-            ByVal lpKeyName As String, ByVal lpString As String, _
-            ByVal lpFileName As String) As Integer
+            "WritePrivateProfileStringA" (<MarshalAs(UnmanagedType.LPStr)> ByVal lpApplicationName As String, _
+            <MarshalAs(UnmanagedType.LPStr)> ByVal lpKeyName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpString As String, _
+            <MarshalAs(UnmanagedType.LPStr)> ByVal lpFileName As String) As Integer
 
 #End Region
 

@@ -28,17 +28,17 @@ Public Class StartTests
 
         WhenShown(Of NowBook.Form4)(
             Sub(book)
-                Find(Of TextBox)(book, "TitleText").Text = "New title"
+                Find(Of TextBox)(book, "TitleText").Text = "新しい題名"
                 Find(Of TextBox)(book, "ArtistText").Text = "Writer"
                 Find(Of TextBox)(book, "ISBNText").Text = ""
                 Find(Of TextBox)(book, "RateText").Text = "4"
                 Click(book, "Button1")
             End Sub)
         Click(main, "Button3")
-        Assert.Contains("[Book]" & vbLf & "Title=New title" & vbLf & "Artist=Writer" & vbLf & "ISBN=" & vbLf & "MyRate=4" & vbLf, Ini())
+        Assert.Contains("[Book]" & vbLf & "Title=新しい題名" & vbLf & "Artist=Writer" & vbLf & "ISBN=" & vbLf & "MyRate=4" & vbLf, Ini())
 
         Click(main, "Button1")
-        Assert.Contains("&keyword=New title%20Writer""", File.ReadAllText(OnServer(ftp & "nr.html")))
+        Assert.Contains("&keyword=新しい題名%20Writer""", File.ReadAllText(OnServer(ftp & "nr.html"), Text.Encoding.GetEncoding("Shift_JIS")))
         main.Close()
     End Sub
 End Class
